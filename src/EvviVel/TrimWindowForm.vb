@@ -1,0 +1,5 @@
+Namespace EvviVel
+	Public Class TrimWindowForm
+		Inherits Form
+	End Class
+End Namespace
