@@ -190,14 +190,27 @@ Namespace Autodesk.AutoCAD.EditorInput
 		Public Value As SelectionSet
 	End Class
 
+	Public Class PromptDoubleResult
+		Public Status As PromptStatus
+		Public Value As Double
+	End Class
+
 	Public Class SelectionSet
+		Private ReadOnly _ids As ObjectId()
+
+		Friend Sub New(ids As ObjectId())
+			_ids = ids
+		End Sub
+
 		Public Function GetObjectIds() As ObjectId()
-			Throw New NotImplementedException()
+			Return _ids
 		End Function
 	End Class
 
 	Public Class Editor
 		Friend ReadOnly Document As ApplicationServices.Document
+		Friend ImpliedSelection As ObjectId()
+		Public Property CurrentUserCoordinateSystem As Matrix3d = Matrix3d.Identity
 
 		Friend Sub New(document As ApplicationServices.Document)
 			Me.Document = document
@@ -221,12 +234,31 @@ Namespace Autodesk.AutoCAD.EditorInput
 			Return GetPoint(options)
 		End Function
 
+		Public Function GetDouble(message As String) As PromptDoubleResult
+			Dim n As Double() = Nothing
+			Dim status As PromptStatus = Ask(message, n, 1)
+			Return New PromptDoubleResult With {.Status = status, .Value = If(status = PromptStatus.OK, n(0), 0)}
+		End Function
+
+		''' <summary>
+		''' The entities of the current space whose extents meet the extents of the polygon, given
+		''' in the current user coordinate system.
+		''' </summary>
 		Public Function SelectCrossingPolygon(polygon As Point3dCollection) As PromptSelectionResult
-			Throw New NotImplementedException()
+			Dim corners = polygon.Select(Function(p) p.TransformBy(CurrentUserCoordinateSystem)).ToList()
+			Dim space As BlockTableRecord = Document.Database.CurrentSpaceId.GetObject(OpenMode.ForRead)
+			Dim ids As New List(Of ObjectId)
+			For Each id As ObjectId In space
+				Dim entity As Entity = id.GetObject(OpenMode.ForRead)
+				Dim points = entity.Vertices()
+				If Not entity.IsErased AndAlso points.Min(Function(p) p.X) <= corners.Max(Function(p) p.X) AndAlso points.Max(Function(p) p.X) >= corners.Min(Function(p) p.X) AndAlso
+					points.Min(Function(p) p.Y) <= corners.Max(Function(p) p.Y) AndAlso points.Max(Function(p) p.Y) >= corners.Min(Function(p) p.Y) Then ids.Add(id)
+			Next
+			Return New PromptSelectionResult With {.Status = If(ids.Count > 0, PromptStatus.OK, PromptStatus.Error), .Value = New SelectionSet(ids.ToArray())}
 		End Function
 
 		Public Sub SetImpliedSelection(ids As ObjectId())
-			Throw New NotImplementedException()
+			ImpliedSelection = ids
 		End Sub
 
 		''' <summary>
@@ -256,7 +288,122 @@ Namespace Autodesk.AutoCAD.Geometry
 		Public Sub New(x As Double, y As Double, z As Double)
 			Me.X = x : Me.Y = y : Me.Z = z
 		End Sub
+
+		Public Shared Operator -(a As Point3d, b As Point3d) As Vector3d
+			Return New Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z)
+		End Operator
+
+		Public Function TransformBy(leftSide As Matrix3d) As Point3d
+			Dim p As Double() = leftSide.Apply(Me)
+			Return New Point3d(p(0), p(1), p(2))
+		End Function
 	End Structure
+
+	Public Structure Vector3d
+		Public ReadOnly X, Y, Z As Double
+		Public Shared ReadOnly ZAxis As New Vector3d(0, 0, 1)
+
+		Public Sub New(x As Double, y As Double, z As Double)
+			Me.X = x : Me.Y = y : Me.Z = z
+		End Sub
+	End Structure
+
+	''' <summary>
+	''' An affine transform: a 4 by 4 matrix that acts on points as columns.
+	''' </summary>
+	Public Class Matrix3d
+		Private ReadOnly _m(3, 3) As Double
+
+		Private Sub New()
+			For i = 0 To 3
+				_m(i, i) = 1
+			Next
+		End Sub
+
+		Public Shared ReadOnly Property Identity As Matrix3d
+			Get
+				Return New Matrix3d
+			End Get
+		End Property
+
+		Public Shared Function Displacement(vector As Vector3d) As Matrix3d
+			Dim result As New Matrix3d
+			result._m(0, 3) = vector.X : result._m(1, 3) = vector.Y : result._m(2, 3) = vector.Z
+			Return result
+		End Function
+
+		Public Shared Function Scaling(scaleAll As Double, center As Point3d) As Matrix3d
+			Dim result As New Matrix3d
+			For i = 0 To 2
+				result._m(i, i) = scaleAll
+			Next
+			Return About(center, result)
+		End Function
+
+		''' <summary>
+		''' Turns by the angle in radians about the axis through center (Rodrigues' formula).
+		''' </summary>
+		Public Shared Function Rotation(angle As Double, axis As Vector3d, center As Point3d) As Matrix3d
+			Dim length As Double = Math.Sqrt(axis.X ^ 2 + axis.Y ^ 2 + axis.Z ^ 2)
+			Dim k As Double() = {axis.X / length, axis.Y / length, axis.Z / length}
+			Dim result As New Matrix3d
+			For i = 0 To 2
+				For j = 0 To 2
+					result._m(i, j) = (1 - Math.Cos(angle)) * k(i) * k(j) +
+						If(i = j, Math.Cos(angle), If((j - i + 3) Mod 3 = 2, 1, -1) * k(3 - i - j) * Math.Sin(angle))
+				Next
+			Next
+			Return About(center, result)
+		End Function
+
+		Private Shared Function About(center As Point3d, linear As Matrix3d) As Matrix3d
+			Return Displacement(center - New Point3d) * linear * Displacement(New Point3d - center)
+		End Function
+
+		Public Shared Operator *(a As Matrix3d, b As Matrix3d) As Matrix3d
+			Dim result As New Matrix3d
+			For i = 0 To 3
+				For j = 0 To 3
+					Dim sum As Double = 0
+					For k = 0 To 3
+						sum += a._m(i, k) * b._m(k, j)
+					Next
+					result._m(i, j) = sum
+				Next
+			Next
+			Return result
+		End Operator
+
+		''' <summary>
+		''' The linear part is inverted through its adjugate, then the displacement is undone.
+		''' </summary>
+		Public Function Inverse() As Matrix3d
+			Dim result As New Matrix3d
+			Dim determinant As Double = 0
+			For i = 0 To 2
+				For j = 0 To 2
+					result._m(i, j) = _m((j + 1) Mod 3, (i + 1) Mod 3) * _m((j + 2) Mod 3, (i + 2) Mod 3) -
+						_m((j + 1) Mod 3, (i + 2) Mod 3) * _m((j + 2) Mod 3, (i + 1) Mod 3)
+				Next
+				determinant += _m(0, i) * result._m(i, 0)
+			Next
+			For i = 0 To 2
+				For j = 0 To 2
+					result._m(i, j) /= determinant
+				Next
+			Next
+			For i = 0 To 2
+				For j = 0 To 2
+					result._m(i, 3) -= result._m(i, j) * _m(j, 3)
+				Next
+			Next
+			Return result
+		End Function
+
+		Friend Function Apply(point As Point3d) As Double()
+			Return Enumerable.Range(0, 3).Select(Function(i) _m(i, 0) * point.X + _m(i, 1) * point.Y + _m(i, 2) * point.Z + _m(i, 3)).ToArray()
+		End Function
+	End Class
 
 	Public Structure Point2d
 		Public ReadOnly X, Y As Double
@@ -328,6 +475,33 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
 	Public MustInherit Class Entity
 		Inherits DBObject
+
+		Public MustOverride Sub TransformBy(transform As Matrix3d)
+
+		''' <summary>
+		''' The points whose extents are the entity's.
+		''' </summary>
+		Friend MustOverride Function Vertices() As IEnumerable(Of Point3d)
+	End Class
+
+	Public Class Line
+		Inherits Entity
+		Public Property StartPoint As Point3d
+		Public Property EndPoint As Point3d
+
+		Public Sub New(pointer1 As Point3d, pointer2 As Point3d)
+			StartPoint = pointer1
+			EndPoint = pointer2
+		End Sub
+
+		Public Overrides Sub TransformBy(transform As Matrix3d)
+			StartPoint = StartPoint.TransformBy(transform)
+			EndPoint = EndPoint.TransformBy(transform)
+		End Sub
+
+		Friend Overrides Function Vertices() As IEnumerable(Of Point3d)
+			Return {StartPoint, EndPoint}
+		End Function
 	End Class
 
 	''' <summary>
@@ -344,10 +518,89 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 		Public Sub AddVertexAt(index As Integer, pt As Point2d, bulge As Double, startWidth As Double, endWidth As Double)
 			_vertices.Insert(index, pt)
 		End Sub
+
+		Public ReadOnly Property NumberOfVertices As Integer
+			Get
+				Return _vertices.Count
+			End Get
+		End Property
+
+		Public Function GetPoint3dAt(index As Integer) As Point3d
+			Return New Point3d(_vertices(index).X, _vertices(index).Y, 0)
+		End Function
+
+		Public Overrides Sub TransformBy(transform As Matrix3d)
+			For i = 0 To _vertices.Count - 1
+				Dim p As Point3d = GetPoint3dAt(i).TransformBy(transform)
+				_vertices(i) = New Point2d(p.X, p.Y)
+			Next
+		End Sub
+
+		Friend Overrides Function Vertices() As IEnumerable(Of Point3d)
+			Return Enumerable.Range(0, NumberOfVertices).Select(AddressOf GetPoint3dAt)
+		End Function
+	End Class
+
+	''' <summary>
+	''' Holds the entities appended to it; For Each gives their ids.
+	''' </summary>
+	Public Class BlockTableRecord
+		Inherits DBObject
+		Private ReadOnly _ids As New List(Of ObjectId)
+		Public Property Name As String
+		Public Property Origin As Point3d
+
+		Public Function AppendEntity(entity As Entity) As ObjectId
+			_ids.Add(entity.ObjectId)
+			Return entity.ObjectId
+		End Function
+
+		Public Function GetEnumerator() As IEnumerator(Of ObjectId)
+			Return _ids.GetEnumerator()
+		End Function
+	End Class
+
+	Public Class BlockReference
+		Inherits Entity
+		Public ReadOnly Property BlockTableRecord As ObjectId
+		''' <summary>
+		''' Maps the block's own coordinates to the drawing's.
+		''' </summary>
+		Public Property BlockTransform As Matrix3d
+
+		Public Sub New(position As Point3d, blockTableRecord As ObjectId)
+			Me.BlockTableRecord = blockTableRecord
+			BlockTransform = Matrix3d.Displacement(position - Block.Origin)
+		End Sub
+
+		Private ReadOnly Property Block As BlockTableRecord
+			Get
+				Return BlockTableRecord.GetObject(OpenMode.ForRead)
+			End Get
+		End Property
+
+		Public ReadOnly Property Position As Point3d
+			Get
+				Return Block.Origin.TransformBy(BlockTransform)
+			End Get
+		End Property
+
+		Public Overrides Sub TransformBy(transform As Matrix3d)
+			BlockTransform = transform * BlockTransform
+		End Sub
+
+		Friend Overrides Function Vertices() As IEnumerable(Of Point3d)
+			Dim points As New List(Of Point3d)
+			For Each id As ObjectId In Block
+				points.AddRange(CType(id.GetObject(OpenMode.ForRead), Entity).Vertices().Select(Function(p) p.TransformBy(BlockTransform)))
+			Next
+			Return points
+		End Function
 	End Class
 
 	Public Class Database
 		Public ReadOnly Property TransactionManager As New TransactionManager
+		Public ReadOnly Property CurrentSpaceId As ObjectId = New BlockTableRecord With {.Name = "*Model_Space"}.ObjectId
 	End Class
 
 	Public Class TransactionManager
