@@ -6,7 +6,7 @@ Imports Strings
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class AddInTests
-	Private Const ArchitectureTitle As String = "AutoCAD Architecture 2026 - [Drawing1.dwg]"
+	Friend Const ArchitectureTitle As String = "AutoCAD Architecture 2026 - [Drawing1.dwg]"
 
 	''' <summary>
 	''' Runs the action, or the typed lines in the stand-in host, and returns what it printed.
@@ -32,7 +32,6 @@ Public Class AddInTests
 	''' </summary>
 	Friend Shared Function Start(title As String, enableReactor As Boolean) As String
 		StartUp_Class_1.DisableCommandReactor()
-		StartUp_Class_1.reactorEnabled = False
 		StartUp_Class_1.IsArchitecture = Nothing
 		Environment.SetEnvironmentVariable("ACAD_TITLE", title)
 		Environment.SetEnvironmentVariable("ACAD_VERSION", Nothing)
@@ -41,7 +40,7 @@ Public Class AddInTests
 		Return Capture(Sub() Host.LoadAddIn(GetType(md_Commands).Assembly.Location))
 	End Function
 
-	Private Shared Function ReactorRuns(output As String) As Integer
+	Friend Shared Function ReactorRuns(output As String) As Integer
 		Return output.Split({vbLf}, StringSplitOptions.None).Count(Function(line) line.TrimEnd() = StringTable.CachedText33().Trim())
 	End Function
 

@@ -51,6 +51,7 @@ Namespace EvviVel
 		Public Shared Sub DisableCommandReactor()
 			If reactorEnabled Then _
 				RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf EnableCommandReactor
+			reactorEnabled = False
 		End Sub
 
 		Public Shared Sub SetUpCommandReactor()
