@@ -3,12 +3,12 @@ Imports EvviVel
 
 Public Class DialogTests
 	''' <summary>
-	''' Runs TrimWindow_Settings in the host; once the dialog shows, the action works it.
+	''' Runs TrimWindow_Settings in the host; once a T shows, the action works it.
 	''' </summary>
-	Private Shared Sub WithDialog(action As Action(Of TrimWindowForm))
+	Private Shared Sub WithDialog(Of T As Form)(action As Action(Of T))
 		Dim timer As New Timer With {.Interval = 100}
 		AddHandler timer.Tick, Sub()
-								   Dim dialog = Application.OpenForms.OfType(Of TrimWindowForm)().FirstOrDefault()
+								   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
 								   If dialog Is Nothing Then Return
 								   timer.Stop()
 								   action(dialog)
@@ -18,7 +18,7 @@ Public Class DialogTests
 	End Sub
 
 	Private Shared Sub SetReactor(enable As Boolean)
-		WithDialog(Sub(dialog)
+		WithDialog(Of TrimWindowForm)(Sub(dialog)
 					   dialog.CheckReactor.Checked = enable
 					   dialog.ButtonOK.PerformClick()
 				   End Sub)
@@ -31,7 +31,7 @@ Public Class DialogTests
 		settings.CopyToClipboard = True
 		settings.CreateBlock = False
 		Dim shown As Boolean() = Nothing
-		WithDialog(Sub(dialog)
+		WithDialog(Of TrimWindowForm)(Sub(dialog)
 					   shown = {dialog.RadioClipboard.Checked, dialog.RadioDrawing.Checked, dialog.CheckBlock.Checked, dialog.CheckReactor.Checked}
 					   dialog.RadioDrawing.Checked = True
 					   dialog.CheckBlock.Checked = True
@@ -41,7 +41,7 @@ Public Class DialogTests
 		Assert.Equal({True, False, False, False}, shown)
 		Assert.Equal({False, True, True}, {settings.CopyToClipboard, settings.CreateBlock, settings.EnableReactor})
 		Assert.Equal(1, AddInTests.ReactorRuns(AddInTests.Run("REGEN")))
-		WithDialog(Sub(dialog)
+		WithDialog(Of TrimWindowForm)(Sub(dialog)
 					   dialog.RadioClipboard.Checked = True
 					   dialog.CheckReactor.Checked = False
 					   dialog.ButtonCancel.PerformClick()
@@ -51,5 +51,18 @@ Public Class DialogTests
 		Assert.Equal(0, AddInTests.ReactorRuns(AddInTests.Run("REGEN")))
 		SetReactor(True)
 		Assert.Equal(1, AddInTests.ReactorRuns(AddInTests.Run("REGEN")))
+	End Sub
+
+	<Fact>
+	Public Sub NewerVersionGetsAMessageInsteadOfTheDialog()
+		Environment.SetEnvironmentVariable("ACAD_VERSION", "26.0")
+		Dim shown As Form = Nothing
+		WithDialog(Of Form)(Sub(form)
+								shown = form
+								form.Close()
+							End Sub)
+		Environment.SetEnvironmentVariable("ACAD_VERSION", Nothing)
+		Assert.NotNull(shown)
+		Assert.IsNotType(Of TrimWindowForm)(shown)
 	End Sub
 End Class
