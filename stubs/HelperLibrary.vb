@@ -84,7 +84,7 @@ Namespace PELREDEX_AutoCAD.Geometry
 						result.Add(New Line(piece(0), piece(1)))
 					Next
 				ElseIf polyline IsNot Nothing Then
-					Dim vertices = Enumerable.Range(0, polyline.NumberOfVertices).Select(AddressOf polyline.GetPoint3dAt).ToList()
+					Dim vertices = polyline.Vertices().ToList()
 					If polyline.Closed AndAlso vertices.All(Function(p) p.X >= low.X AndAlso p.X <= high.X AndAlso p.Y >= low.Y AndAlso p.Y <= high.Y) Then
 						result.Add(NewPolyline(vertices, True))
 					Else
