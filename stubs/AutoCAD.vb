@@ -132,7 +132,6 @@ Namespace Autodesk.AutoCAD.Runtime
 	End Class
 
 	Public Enum CommandFlags
-		Modal = 0
 		NoUndoMarker = 256
 	End Enum
 
@@ -456,7 +455,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 	End Structure
 
 	Public MustInherit Class DBObject
-		Implements IDisposable
 		Public Property IsErased As Boolean
 
 		Public ReadOnly Property ObjectId As ObjectId
@@ -467,9 +465,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
 		Public Sub [Erase]()
 			IsErased = True
-		End Sub
-
-		Public Sub Dispose() Implements IDisposable.Dispose
 		End Sub
 	End Class
 
