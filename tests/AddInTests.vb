@@ -75,9 +75,16 @@ Public Class AddInTests
 	<InlineData("25.1s", True)>
 	<InlineData("25.2s", False)>
 	<InlineData("R25.1", False)>
-	Public Sub ValidCadVersionAllowsUpToTheLimit(version As String, valid As Boolean)
+	<InlineData("24.3s", True, "de-DE")>
+	Public Sub ValidCadVersionAllowsUpToTheLimit(version As String, valid As Boolean, Optional culture As String = "")
 		Environment.SetEnvironmentVariable("ACAD_VERSION", version)
-		Assert.Equal(valid, md_Commands.ValidCadVersion(25.1))
+		Dim original = Globalization.CultureInfo.CurrentCulture
+		Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(culture)
+		Try
+			Assert.Equal(valid, md_Commands.ValidCadVersion(25.1))
+		Finally
+			Threading.Thread.CurrentThread.CurrentCulture = original
+		End Try
 	End Sub
 
 	<Fact>

@@ -51,6 +51,7 @@ Namespace EvviVel
 		Public Shared Sub DisableCommandReactor()
 			If reactorEnabled Then _
 				RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf EnableCommandReactor
+			If _currentDocument IsNot Nothing Then RemoveHandler _currentDocument.CommandEnded, AddressOf OnCommandEnd
 			reactorEnabled = False
 		End Sub
 

@@ -31,7 +31,7 @@ Namespace EvviVel
 			Dim myCheckNumber As Double
 			Dim myCheckString As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable(Strings.StringTable.CachedText42())
 
-			If myCheckString IsNot Nothing AndAlso Double.TryParse(myCheckString.ToString.Substring(0, 4), myCheckNumber) = True AndAlso myCheckNumber <= maxversion Then rslt = True
+			If myCheckString IsNot Nothing AndAlso Double.TryParse(myCheckString.ToString.Substring(0, 4), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, myCheckNumber) = True AndAlso myCheckNumber <= maxversion Then rslt = True
 
 			Return rslt
 		End Function
@@ -41,9 +41,11 @@ Namespace EvviVel
 			Dim _Dlg As New TrimWindowForm
 			If ValidCadVersion(25.1) = False Then
 				MessageBox.Show(Strings.StringTable.CachedText43(), Strings.StringTable.CachedText44(), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+				_Dlg.Dispose()
 				Exit Sub
 			End If
 			Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(_Dlg)
+			_Dlg.Dispose()
 		End Sub
 
 		<LispFunction("l+TrimWindow")>
@@ -81,7 +83,7 @@ Namespace EvviVel
 					Dim lsbOpts2 As New Autodesk.AutoCAD.EditorInput.PromptCornerOptions(
 						Strings.StringTable.CachedText47(), lsbPtA
 					)
-					lsbOpts.AllowNone = True
+					lsbOpts2.AllowNone = True
 
 					loResult = Edt.GetCorner(lsbOpts2)
 					If Not loResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then Return New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.LispDataType.Nil)
