@@ -202,9 +202,7 @@ Namespace EvviVel
 			' transaction.
 			If JigMoveRorationScale.JIGMove(objectIDS, WindowCenter) = False Then
 				For Each objId As Autodesk.AutoCAD.DatabaseServices.ObjectId In objectIDS
-					DirectCast(Act.Transaction.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite),
-						   Autodesk.AutoCAD.DatabaseServices.Entity
-					).Erase()
+					Act.Transaction.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite).Erase()
 				Next
 			End If
 		End Sub
