@@ -3,7 +3,6 @@ Namespace Strings
 	''' Holds the add-in's fixed texts as one byte block. Each CachedTextNN accessor returns one
 	''' slice, decoded as UTF-8 on first use and then kept in _textCache.
 	''' </summary>
-	<Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Auto, CharSet:=Runtime.InteropServices.CharSet.Auto)>
 	Friend Class StringTable
 		''' <summary>
 		''' After the shared constructor runs, this holds the restored bytes. Accessors read it by
